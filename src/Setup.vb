@@ -1,5 +1,5 @@
 Public Class Setup
-    Dim strSetupPfad As String
+    Friend strSetupPfad As String
     Dim strSetup As String
 
     Private Sub FrontendAktualisieren_Click(sender As System.Object, e As System.EventArgs) Handles FrontendAktualisieren.Click
@@ -13,6 +13,7 @@ Public Class Setup
         FrontendAktualisieren.Text = "&KPP Prüfungstool SQL Version 6.06"
         Willkommen.Text = "Willkommen beim Update vom KPP Prüfungstool SQL auf Version 6.06 (Lokale Installation)"
         Me.Text = "Update KPPPT 6.06 (Lokale Installation) - Updateversion 6.06 vom 16.01.2023"
+        strSetupPfad = New IO.FileInfo(Application.ExecutablePath).DirectoryName & "\"
 
         ' Runs before anything else, because the handlers below write to gLogW without checking
         ' whether it is open.
