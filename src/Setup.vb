@@ -102,7 +102,7 @@ Public Class Setup
             gLogW.WriteLine("[" & Date.Now.ToString & "] Installation SQL Server OLEDB abgeschlossen.")
         End If
 
-        If MSSQLODBC.Enabled = False And MSSQLODBC.Enabled = False Then
+        If MSSQLOLEDB.Enabled = False And MSSQLODBC.Enabled = False Then
             System_pruefen()
         End If
 
@@ -120,7 +120,7 @@ Public Class Setup
             gLogW.WriteLine("[" & Date.Now.ToString & "] Installation SQL Server ODBC abgeschlossen.")
         End If
 
-        If MSSQLODBC.Enabled = False And MSSQLODBC.Enabled = False Then
+        If MSSQLOLEDB.Enabled = False And MSSQLODBC.Enabled = False Then
             System_pruefen()
         End If
 
