@@ -2,11 +2,12 @@ Imports System.IO
 Imports System.Text
 
 ''' <summary>
-''' Liest und schreibt Werte einer INI-Datei ([Abschnitt], Schlüssel=Wert) im ANSI-Zeichensatz,
-''' wie es das KPPPT-Frontend mit KPPPT.ini tut.
+''' Liest und schreibt Werte einer INI-Datei ([Abschnitt], Schlüssel=Wert) im ANSI-Zeichensatz
+''' (Windows-1252), wie das KPPPT-Frontend KPPPT.ini liest.
 ''' </summary>
 Public Class INIDatei
     Private ReadOnly Dateipfad As String
+    Private ReadOnly Zeichensatz As Encoding = Encoding.GetEncoding(1252)
 
     Public Sub New(ByVal pDateipfad As String)
         Dateipfad = pDateipfad
@@ -15,7 +16,7 @@ Public Class INIDatei
     ''' <summary>Setzt Schlüssel=Wert im Abschnitt; Abschnitt und Schlüssel werden angelegt, wenn sie fehlen.</summary>
     Public Sub WertSchreiben(ByVal pAbschnitt As String, ByVal pSchluessel As String, ByVal pWert As String)
         Dim Zeilen As New List(Of String)
-        If File.Exists(Dateipfad) Then Zeilen.AddRange(File.ReadAllLines(Dateipfad, Encoding.Default))
+        If File.Exists(Dateipfad) Then Zeilen.AddRange(File.ReadAllLines(Dateipfad, Zeichensatz))
 
         Dim Abschnittsende As Integer = -1
         Dim i As Integer = 0
@@ -26,7 +27,7 @@ Public Class INIDatei
                 If Zeilen(i).Trim.StartsWith("[") Then Exit Do
                 If SchluesselVon(Zeilen(i)) = LCase(pSchluessel) Then
                     Zeilen(i) = pSchluessel & "=" & pWert
-                    File.WriteAllLines(Dateipfad, Zeilen, Encoding.Default)
+                    File.WriteAllLines(Dateipfad, Zeilen, Zeichensatz)
                     Exit Sub
                 End If
                 If Zeilen(i).Trim <> "" Then Abschnittsende = i + 1
@@ -39,7 +40,7 @@ Public Class INIDatei
             Abschnittsende = Zeilen.Count
         End If
         Zeilen.Insert(Abschnittsende, pSchluessel & "=" & pWert)
-        File.WriteAllLines(Dateipfad, Zeilen, Encoding.Default)
+        File.WriteAllLines(Dateipfad, Zeilen, Zeichensatz)
     End Sub
 
     ''' <summary>Gibt den Wert des Schlüssels zurück, höchstens pGroesse - 1 Zeichen, oder pStandard, wenn er fehlt.</summary>
@@ -47,7 +48,7 @@ Public Class INIDatei
         WertLesen = pStandard
         If File.Exists(Dateipfad) Then
             Dim ImAbschnitt As Boolean = False
-            For Each Zeile As String In File.ReadAllLines(Dateipfad, Encoding.Default)
+            For Each Zeile As String In File.ReadAllLines(Dateipfad, Zeichensatz)
                 If Zeile.Trim.StartsWith("[") Then
                     ImAbschnitt = IstAbschnitt(Zeile, pAbschnitt)
                 ElseIf ImAbschnitt AndAlso SchluesselVon(Zeile) = LCase(pSchluessel) Then
