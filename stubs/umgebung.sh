@@ -18,7 +18,7 @@ if ! dpkg -s $pakete >/dev/null 2>&1; then
 fi
 service postgresql start >/dev/null
 
-for projekt in src stubs/Msiexec stubs/Notepad stubs/SqlServer; do dotnet build -nologo -v q "$projekt"; done
+for projekt in src stubs/Msiexec stubs/Notepad stubs/SqlServer; do dotnet build -nologo -v q -clp:NoSummary "$projekt"; done
 chmod +x stubs/bin/*.exe
 
 if ! pgrep -f "stubs/bin/SqlServer.exe" >/dev/null; then
