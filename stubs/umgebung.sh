@@ -17,6 +17,7 @@ if ! dpkg -s $pakete >/dev/null 2>&1; then
   DEBIAN_FRONTEND=noninteractive apt-get install -y -q $pakete
 fi
 service postgresql start >/dev/null
+getent hosts "$(hostname)" >/dev/null || echo "127.0.0.1 $(hostname)" >> /etc/hosts
 
 for projekt in src stubs/Msiexec stubs/Notepad stubs/SqlServer; do dotnet build -nologo -v q -clp:NoSummary "$projekt"; done
 chmod +x stubs/bin/*.exe

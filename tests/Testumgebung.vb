@@ -42,6 +42,7 @@ Public MustInherit Class Testumgebung
         gInstallPfad = "" : gProvider = "" : gFehler = 0 : gKeineInidateiVorhanden = False
         gUrsprungsServername = "" : gUrsprungsOLEDB = "" : gSQLUser = "" : gSQLPasswort = "" : gSQLDBNAme = ""
         gServerText = "" : gDBText = "" : gClientText = ""
+        If gLogW IsNot Nothing Then gLogW.Close()
     End Sub
 
     Protected ReadOnly Property Hauptfenster As Setup
@@ -125,9 +126,9 @@ Public MustInherit Class Testumgebung
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
+        Uhr.Stop()
         Uhr.Dispose()
         Zuruecksetzen()
-        If gLogW IsNot Nothing Then gLogW.Close()
         IO.Directory.Delete(Installordner, True)
     End Sub
 End Class
