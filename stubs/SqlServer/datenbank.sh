@@ -14,6 +14,7 @@ SELECT format('CREATE DATABASE %I OWNER %I', :'db', :'user') WHERE NOT EXISTS (S
 SQL
 
 als_postgres -d "$db" -v "user=$user" -v "version=$version" <<'SQL'
+SET client_min_messages TO warning;
 SET ROLE :"user";
 CREATE TABLE IF NOT EXISTS _tabVersion (DBVersion varchar(10));
 DELETE FROM _tabVersion;
