@@ -24,20 +24,17 @@ Public Class TreiberTests
     End Sub
 
     <Fact>
-    Public Sub FehlendesPaket_WirdAlsFehlschlagProtokolliert()
-        Hauptfenster.strSetupPfad = Installordner & "/"
-        Hauptfenster.MSSQLODBC.PerformClick()
-
-        Assert.True(MSODBCSQLNichtInstalliert())
-        Assert.True(Hauptfenster.MSSQLODBC.Enabled)
-        Assert.Contains("Installation SQL Server ODBC fehlgeschlagen", Protokoll())
-    End Sub
-
-    <Fact>
-    Public Sub ErstMitBeidenTreibernPruefenSieDasSystemErneut()
+    Public Sub FehlendesPaketBleibtAktiv_ErstMitBeidenTreibernWirdDasSystemGeprueft()
         Hauptfenster.MSSQLODBC.PerformClick()
         Assert.DoesNotContain("Systemprüfung...", Protokoll())
+        Hauptfenster.strSetupPfad = Installordner & "/"
+        Hauptfenster.MSSQLOLEDB.PerformClick()
+        Assert.True(MSOLEDBSQLNichtInstalliert())
+        Assert.True(Hauptfenster.MSSQLOLEDB.Enabled)
+        Assert.Contains("Installation SQL Server OLEDB fehlgeschlagen", Protokoll())
+        Assert.DoesNotContain("Systemprüfung...", Protokoll())
 
+        Hauptfenster.strSetupPfad = Setupordner
         Hauptfenster.MSSQLOLEDB.PerformClick()
         Assert.Contains("Systemprüfung...", Protokoll())
         Assert.Contains("Die KPPPT-Datenbank muss von Version 6.05 auf Version 6.06 aktualisiert werden.", gDBText)
