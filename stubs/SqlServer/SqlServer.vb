@@ -183,7 +183,7 @@ Module SqlServer
             Return Nothing
         End Try
 
-        Dim Antwort As New BinaryWriter(New MemoryStream, Encoding.Unicode)
+        Dim Antwort As New BinaryWriter(New MemoryStream)
         ' ENVCHANGE database, then LOGINACK (TDS 7.4, version 15.0.2000) and DONE
         Dim Umgebung As Byte() = Token(Sub(w)
                                            w.Write(CByte(1)) : BVarchar(w, Datenbankname) : BVarchar(w, "")
@@ -203,7 +203,7 @@ Module SqlServer
     Function StapelAusfuehren(ByVal Datenbank As NpgsqlConnection, ByVal Stapel As Byte()) As Byte()
         Dim Kopflaenge As Integer = BitConverter.ToInt32(Stapel, 0) ' ALL_HEADERS
         Dim Text As String = Encoding.Unicode.GetString(Stapel, Kopflaenge, Stapel.Length - Kopflaenge)
-        Dim Antwort As New BinaryWriter(New MemoryStream, Encoding.Unicode)
+        Dim Antwort As New BinaryWriter(New MemoryStream)
         Try
             Using Befehl As New NpgsqlCommand(Text, Datenbank), Leser As NpgsqlDataReader = Befehl.ExecuteReader()
                 Do
