@@ -103,7 +103,9 @@ Public Class Setup
         End If
 
         If MSSQLOLEDB.Enabled = False And MSSQLODBC.Enabled = False Then
+            gProvider = Provider_Bestimmen()
             System_pruefen()
+            OfficePfad.Text = gServerText + vbCrLf + vbCrLf + gDBText + vbCrLf + vbCrLf + gClientText
         End If
 
     End Sub
@@ -121,7 +123,9 @@ Public Class Setup
         End If
 
         If MSSQLOLEDB.Enabled = False And MSSQLODBC.Enabled = False Then
+            gProvider = Provider_Bestimmen()
             System_pruefen()
+            OfficePfad.Text = gServerText + vbCrLf + vbCrLf + gDBText + vbCrLf + vbCrLf + gClientText
         End If
 
     End Sub

@@ -38,5 +38,7 @@ Public Class TreiberTests
         Hauptfenster.MSSQLOLEDB.PerformClick()
         Assert.Contains("Systemprüfung...", Protokoll())
         Assert.Contains("Die KPPPT-Datenbank muss von Version 6.05 auf Version 6.06 aktualisiert werden.", gDBText)
+        Assert.Equal("MSOLEDBSQL", gProvider)
+        Assert.Contains(gDBText, Hauptfenster.OfficePfad.Text)
     End Sub
 End Class
