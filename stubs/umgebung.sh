@@ -16,6 +16,9 @@ if ! dpkg -s $pakete >/dev/null 2>&1; then
   apt-get update -q
   DEBIAN_FRONTEND=noninteractive apt-get install -y -q $pakete
 fi
+# A server ended together with the session that started it can leave its socket lock behind, naming
+# a process that is not yet gone; PostgreSQL then refuses to start.
+pg_isready -q || rm -f /var/run/postgresql/.s.PGSQL.*.lock
 service postgresql start >/dev/null
 getent hosts "$(hostname)" >/dev/null || echo "127.0.0.1 $(hostname)" >> /etc/hosts
 
