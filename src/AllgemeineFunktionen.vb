@@ -276,7 +276,8 @@ Module AllgemeineFunktionen
         gServerText = "Die KPPPT-Datenbank befindet sich auf dem Server: " & gUrsprungsServername
 
         'prüfen, ob es der lokale Rechner ist.
-        If UCase(gUrsprungsServername).Contains(UCase(My.Computer.Name)) = False Then
+        Dim ServerRechner As String = UCase(Split(gUrsprungsServername, "\")(0))
+        If UCase(gUrsprungsServername).Contains(UCase(My.Computer.Name)) = False And ServerRechner <> "." And ServerRechner <> "(LOCAL)" And ServerRechner <> "LOCALHOST" Then
             gServerText &= vbCrLf & "Dieser Server befindet sich nicht auf dem lokalen Computer. Bitte verwenden Sie die Netzwerkversion des Updates."
             gLogW.WriteLine("[" & System.DateTime.Now.ToString & "] Der Server " & gUrsprungsServername & " befindet sich nicht auf dem lokalen Computer " & My.Computer.Name)
             Setup.SQLDB.Enabled = False
@@ -690,6 +691,7 @@ Fehlerbehandlung:
             Dim pos1 As Integer
             Dim pos2 As Integer
             pos1 = InStr(1, pVerbindungKomplett, pParametername & "=")
+            If pos1 = 0 Then Return ""
             pos2 = InStr(pos1, pVerbindungKomplett, ";")
             If pos2 = 0 Then
                 pos2 = Len(pVerbindungKomplett) + 1

@@ -30,6 +30,29 @@ Public Class StartTests
     End Sub
 
     <Fact>
+    Public Sub LokalerServerOhneRechnername_BietetDieUpdatesAn()
+        Registrieren()
+        IniSchreiben("6.05", Datenquelle:=".\KPPPT")
+        Starten()
+
+        Assert.DoesNotContain("nicht auf dem lokalen Computer", Hauptfenster.OfficePfad.Text)
+        Assert.Contains("Die KPPPT-Datenbank muss von Version 6.05 auf Version 6.06 aktualisiert werden.", Hauptfenster.OfficePfad.Text)
+        Assert.True(Hauptfenster.SQLDB.Enabled)
+        Assert.True(Hauptfenster.FrontendAktualisieren.Enabled)
+    End Sub
+
+    <Fact>
+    Public Sub VerbindungOhneUserID_PrueftDasSystemOhneAbsturz()
+        Registrieren()
+        IniSchreiben("6.05", Anmeldung:="Integrated Security=SSPI")
+        Starten()
+
+        Assert.Equal("", gSQLUser)
+        Assert.Contains("Die KPPPT-Datenbank befindet sich auf dem Server: " & Server, Hauptfenster.OfficePfad.Text)
+        Assert.Contains("nicht erreichbar", Assert.Single(Meldungen))
+    End Sub
+
+    <Fact>
     Public Sub NichtRegistriert_FragtNachDemFrontendordner()
         Registrieren(Anwendung:=False)
         Bei("ProgrammNichtRegistriert", Sub(Fenster)

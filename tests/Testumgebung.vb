@@ -72,12 +72,12 @@ Public MustInherit Class Testumgebung
     End Sub
 
     ''' <summary>KPPPT.ini as the installed frontend has it.</summary>
-    Protected Sub IniSchreiben(ByVal Version As String, Optional ByVal SQLPasswort As String = Passwort)
+    Protected Sub IniSchreiben(ByVal Version As String, Optional ByVal SQLPasswort As String = Passwort, Optional ByVal Anmeldung As String = "User ID=kpppt", Optional ByVal Datenquelle As String = "")
         Dim Ini As New INIDatei(Installordner & "/KPPPT.ini")
         Ini.WertSchreiben("KPPPT", "SQLServer", "KPPPT")
         Ini.WertSchreiben("KPPPT", "VersionFuerUpdate", Version)
         Ini.WertSchreiben("Verbindungen", "DBName1", "KPPPT")
-        Ini.WertSchreiben("Verbindungen", "VerbindungOLEDB1", "Provider=MSOLEDBSQL;Persist Security Info=True;User ID=kpppt;Initial Catalog=KPPPT;Data Source=" & Server & ";Current Language=German")
+        Ini.WertSchreiben("Verbindungen", "VerbindungOLEDB1", "Provider=MSOLEDBSQL;Persist Security Info=True;" & Anmeldung & ";Initial Catalog=KPPPT;Data Source=" & If(Datenquelle = "", Server, Datenquelle) & ";Current Language=German")
         Ini.WertSchreiben("Verbindungen", "SQLPW1", fVS(SQLPasswort) & "#######")
     End Sub
 
