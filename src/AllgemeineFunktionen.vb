@@ -304,7 +304,7 @@ Module AllgemeineFunktionen
                     If gVersion = gUrsprungsVersion Then
                         gDBText = "Die KPPPT-Datenbank ist bereits aktuell"
                         Setup.SQLDB.Enabled = False
-                    ElseIf gVersion > gUrsprungsVersion Then
+                    ElseIf gVersion > gUrsprungsVersion Or gUrsprungsVersion = "Version fehlt" Then
                         gDBText = "Die KPPPT-Datenbank muss von Version " & gUrsprungsVersion & " auf Version 6.06 aktualisiert werden."
                         Setup.SQLDB.Enabled = True
                     Else
@@ -493,6 +493,7 @@ Module AllgemeineFunktionen
         If Not (rkNeu Is Nothing) Then
 
             gInstallPfad = CType(rkNeu.GetValue("InstallLocation"), String)
+            rkNeu.Close()
 
         Else
             My.Forms.ProgrammNichtRegistriert.ShowDialog()
@@ -649,6 +650,7 @@ Module AllgemeineFunktionen
         'Registry ändern für Wiederherstellung bei Versionsänderungen
         RegistryRoot.SetStringValue(HKEY_LOCAL_MACHINE, gRegKeyPath, pWas & "Link", strPath & "\" & gLinkName & ".lnk")
         gLogW.WriteLine("[" & System.DateTime.Now.ToString & "] Eintrag in Registry für " & pWas & "Link: " & rkNeu.GetValue(pWas & "Link"))
+        rkNeu.Close()
 
         Desktop_aktualisieren.WinApi.RefreshDesktop()
 
