@@ -215,9 +215,6 @@ Module AllgemeineFunktionen
         System.Windows.Forms.Application.DoEvents()
         Setup.Enabled = False
 
-        Dim AktuellerOrdner As New IO.FileInfo(System.Windows.Forms.Application.ExecutablePath)
-        Dim InstallPfad As String
-        InstallPfad = AktuellerOrdner.DirectoryName & "\"
         ServerUndFrontendAuslesen()
 
         If gInstallPfad = "" Then

@@ -17,9 +17,9 @@ Public Class Serverangaben
         ' server name unchanged.
         If Len(Portnummer.Text) <> 0 Then strServer = strServer & "," & Portnummer.Text
 
-        gSQLPasswort = DBPasswort.Text.ToString
-        gSQLDBNAme = DBName.Text.ToString
-        gSQLUser = DBBenutzer.Text.ToString
+        gSQLPasswort = DBPasswort.Text
+        gSQLDBNAme = DBName.Text
+        gSQLUser = DBBenutzer.Text
 
         gUrsprungsServername = strServer
         ' The password is not part of this string and is held only in gSQLPasswort. Example:

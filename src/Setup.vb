@@ -1,6 +1,5 @@
 Public Class Setup
     Friend strSetupPfad As String
-    Dim strSetup As String
 
     Private Sub FrontendAktualisieren_Click(sender As System.Object, e As System.EventArgs) Handles FrontendAktualisieren.Click
         ProgrammUpdate()
